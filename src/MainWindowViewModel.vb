@@ -61,8 +61,6 @@ Public Class MainWindowViewModel
 #End Region
     Public Sub InitCommand()
         XmlDataService.LoadSnippets()
-        ' This is the same list the data service saves, so Add and Remove here change the saved
-        ' data.
         SnippetList = XmlDataService.gSnippets.SnippetList
         RefrashTypeList()
         NewCommand()
@@ -82,7 +80,7 @@ Public Class MainWindowViewModel
         If IsEdit Then
 
         Else
-            SnippetList.Add(SelectedSnippet)
+            XmlDataService.gSnippets.SnippetList.Add(SelectedSnippet)
             IsEdit = True
         End If
         XmlDataService.SaveSnippets()
@@ -91,7 +89,7 @@ Public Class MainWindowViewModel
     End Sub
 
     Public Sub DeleteCommand()
-        SnippetList.Remove(SelectedSnippet)
+        XmlDataService.gSnippets.SnippetList.Remove(SelectedSnippet)
         XmlDataService.SaveSnippets()
         Refresh()
     End Sub
