@@ -123,6 +123,10 @@ Public Class MainWindow
         ParamSelection = tbParams.SelectedText
     End Sub
 
+    Private Sub tbCode_TextChanged(sender As Object, e As TextChangedEventArgs) Handles tbCode.TextChanged
+        vm.SnippetTextChangedCommand(tbCode.Text)
+    End Sub
+
     Private Sub tbCode_SelectionChanged(sender As Object, e As RoutedEventArgs) Handles tbCode.SelectionChanged
         btnReplace.IsEnabled = tbCode.SelectionLength > 0
     End Sub
