@@ -41,8 +41,7 @@ Public Class MainWindowViewModel
         End Get
         Set(value As SnippetInfo)
             mSelectedSnippet = value
-            ' This rebuilds the type list from SnippetList, so SnippetList must be set before any
-            ' snippet is selected.
+            ' This rebuilds the type list from the saved snippets, not from a search result.
             RefrashTypeList()
             RaisePropertyChanged("SelectedSnippet")
         End Set
@@ -184,7 +183,7 @@ Public Class MainWindowViewModel
         Dim temp As New ObservableCollection(Of String)
         ' The empty first entry lets a search match snippets whose type is empty.
         temp.Add("")
-        For Each s In SnippetList
+        For Each s In XmlDataService.gSnippets.SnippetList
             If Not temp.Contains(s.SnippetType) Then
                 temp.Add((s.SnippetType))
             End If

@@ -94,6 +94,8 @@ Public Class MainWindowViewModelTests
         Assert.Equal("ReadFile,Loop", Names(vm.SnippetList))
         vm.SearchCommand("read", "")
         Assert.Equal("Reader", Names(vm.SnippetList))
+        vm.SelectionChangedCommand(vm.SnippetList.Single)
+        Assert.Equal({"", "IO"}, vm.SnippetTypeList)
     End Sub
 
     <Fact>
@@ -151,7 +153,7 @@ Public Class MainWindowViewModelTests
         Dim vm = Opened("Dim @x@ = @y@", " x , y ,")
         vm.SelectedSnippet.Name = "dimx"
         vm.SelectedSnippet.Comment = "declares x"
-        gSnippets.SnippetPath = Path.Combine(Path.GetTempPath(), "tempSnippet.snippt")
+        gSnippets.SnippetPath = Path.Combine(Path.GetTempPath(), "tempSnippet.snippet")
         vm.WriteCommand()
 
         Dim ns As XNamespace = "http://schemas.microsoft.com/VisualStudio/2005/CodeSnippet"
