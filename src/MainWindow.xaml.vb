@@ -166,7 +166,7 @@ Public Class MainWindow
 
     Private Sub tbPath_Click(sender As Object, e As RoutedEventArgs)
         ' A cancelled InputBox gives "", which leaves only the file name as the path.
-        gSnippets.SnippetPath = InputBox("请输入我的代码段文件夹。", "", "d:\Users\someone\Documents\Visual Studio 2010\Code Snippets\Visual Basic\My Code Snippets") & "\tempSnippet.snippt"
+        gSnippets.SnippetPath = InputBox("请输入我的代码段文件夹。", "", "d:\Users\someone\Documents\Visual Studio 2010\Code Snippets\Visual Basic\My Code Snippets") & "\tempSnippet.snippet"
     End Sub
 
 End Class
