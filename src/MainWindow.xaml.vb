@@ -146,9 +146,8 @@ Public Class MainWindow
         tbCode.Decorations.Add(wordDecoration)
 
 
-        ' The lazy match colours two strings on one line separately. An empty "" pair is not
-        ' coloured.
-        Dim decorationString = New RegexDecoration() With {.Brush = Brushes.IndianRed, .RegexString = """.+?"""}
+        ' The lazy match colours two strings on one line separately, an empty "" pair too.
+        Dim decorationString = New RegexDecoration() With {.Brush = Brushes.IndianRed, .RegexString = """.*?"""}
         tbCode.Decorations.Add(decorationString)
 
         Dim decorationComment = New RegexDecoration() With {.Brush = Brushes.Green, .RegexString = "'.*"}
