@@ -117,16 +117,15 @@ Public Class MainWindowViewModel
     End Sub
     Public Sub ReplaceAllCommand(param As String)
         Dim str As String = SelectedSnippet.SnippetText
-        Dim key = param
         ' 将所有已经被@包括的字段改为#!!!#
-        str = Regex.Replace(str, "@" & key & "@", "#!!!#")
+        str = Regex.Replace(str, "@" & param & "@", "#!!!#")
 
         '将所有相关字段都用@@包括起来
 
-        str = Regex.Replace(str, key, "@" & key & "@")
+        str = Regex.Replace(str, param, "@" & param & "@")
 
         '将已经处理过后带#!!!#的字段(@@包括)改为只有一个@包括
-        SelectedSnippet.SnippetText = Regex.Replace(str, "#!!!#", "@" & key & "@")
+        SelectedSnippet.SnippetText = Regex.Replace(str, "#!!!#", "@" & param & "@")
     End Sub
     Public Sub DeleteAllCommand(param As String)
         SelectedSnippet.SnippetText = SelectedSnippet.SnippetText.Replace( _
