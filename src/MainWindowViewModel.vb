@@ -184,7 +184,7 @@ Public Class MainWindowViewModel
         temp.Add("")
         For Each s In XmlDataService.gSnippets.SnippetList
             If Not temp.Contains(s.SnippetType) Then
-                temp.Add((s.SnippetType))
+                temp.Add(s.SnippetType)
             End If
         Next
         SnippetTypeList = temp
